@@ -1,0 +1,13 @@
+namespace AutoAni
+{
+    public class AnimationManager
+    {
+        /// <summary>
+        /// Holds no state, so construction has no effects.
+        /// </summary>
+        public AnimationManager()
+        {
+
+        }
+    }
+}
