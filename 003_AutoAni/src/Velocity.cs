@@ -20,7 +20,7 @@ namespace AutoAni
             if (UseRotation)
                 return;
 
-            Position.Lerp(Direction, Speed);
+            Position = Position.Lerp(Direction, Speed);
         }
     }
 
