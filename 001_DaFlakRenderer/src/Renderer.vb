@@ -210,9 +210,9 @@ Public Class Renderer
         mobjGFX.Transform.World = objWorldMat
 
         ' Replaces the perspective projection from the constructor with a pixel space that has its
-        ' origin at the top left and y pointing down. It uses the control's current size, so a
-        ' 640x480 control maps sprite positions 0..640 and 0..480.
-        mobjGFX.Transform.Projection = Matrix.OrthoOffCenterLH(0, mobjTarget.Width, mobjTarget.Height, 0, 0, 1000)
+        ' origin at the top left and y pointing down. It uses the control's current client size, the
+        ' back buffer's size, so a 640x480 client area maps sprite positions 0..640 and 0..480.
+        mobjGFX.Transform.Projection = Matrix.OrthoOffCenterLH(0, mobjTarget.ClientSize.Width, mobjTarget.ClientSize.Height, 0, 0, 1000)
 
         'Apply material color settings
 
@@ -286,6 +286,7 @@ Public Class Renderer
               CreateFlags.HardwareVertexProcessing, mobjPresent)
 
         Catch e As Exception
+            Throw
         End Try
 
         With mobjGFX
@@ -300,8 +301,8 @@ Public Class Renderer
             'Disable culling - surfaces inwards/outwards/both views/directions
             .RenderState.CullMode = Cull.None
 
-            'Disable lighting
-            .RenderState.Lighting = False
+            'Enable lighting, so the material colour set in RenderSprite reaches the vertices
+            .RenderState.Lighting = True
 
             'Enable alphablending
             .RenderState.AlphaBlendEnable = True
@@ -313,8 +314,8 @@ Public Class Renderer
             .SamplerState(0).MagFilter = TextureFilter.None
             .SamplerState(0).MipFilter = TextureFilter.None
 
-            'Set ambient light properties
-            .RenderState.Ambient = Drawing.Color.Black
+            'Set ambient light properties - white keeps the material's ambient colour as it is
+            .RenderState.Ambient = Drawing.Color.White
 
             'Field of view, aspect, zNearClippingPlane, zFarClippingPlane
 

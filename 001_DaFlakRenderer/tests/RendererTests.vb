@@ -87,7 +87,7 @@ Public Class RendererTests
     Dim objDraw As DrawRecord = RenderOne(objSprite)
     Assert.Equal(New Single() {64, 32, 68, 34}, {objDraw.World.M11, objDraw.World.M22, objDraw.World.M41, objDraw.World.M42})
     Assert.Same(mobjTextures(4), objDraw.Texture)
-    Assert.Equal(Color.Orange, objDraw.Material.Diffuse)
+    Assert.Equal(Color.Orange.ToArgb(), objDraw.VertexColor.ToArgb())
     Assert.Equal(New PointF(-1, 1), Apply(objDraw.Projection, 0, 0))
     Assert.Equal(New PointF(1, -1), Apply(objDraw.Projection, 640, 480))
 
@@ -97,6 +97,20 @@ Public Class RendererTests
     Dim objCorner As PointF = Apply(RenderOne(objSprite).World, 1, 0)
     Assert.Equal(116, objCorner.X, 3)
     Assert.Equal(82, objCorner.Y, 3)
+  End Sub
+
+  <Fact>
+  Public Sub PixelSpaceIsTheClientAreaOfABorderedControl()
+    Using objPanel As New Panel With {.Size = New Size(640, 480), .BorderStyle = BorderStyle.FixedSingle},
+      objRenderer As New DaFlakRenderer.Renderer(objPanel, Function(Index) mobjTextures(Index))
+      Dim objScene As New DaFlak.DaFlak
+      objScene.Layers.Add(MakeLayer(True, MakeSprite(0)))
+      objRenderer.RenderScene(objScene)
+
+      Dim objClient As Size = objPanel.ClientSize
+      Assert.NotEqual(objPanel.Size, objClient)
+      Assert.Equal(New PointF(1, -1), Apply(objRenderer.GetDevice().Draws(0).Projection, objClient.Width, objClient.Height))
+    End Using
   End Sub
 
   <Fact>

@@ -10,6 +10,12 @@ Namespace Microsoft.DirectX.Direct3D
     Public Material As Material
     Public PrimitiveType As PrimitiveType
     Public PrimitiveCount As Integer
+    ''' <summary>
+    ''' The colour each vertex takes into texturing. The vertex formats here carry no colour, so it
+    ''' is white with lighting off; with lighting on and no lights, it is the ambient light times
+    ''' the material's ambient colour, with the material's diffuse alpha.
+    ''' </summary>
+    Public VertexColor As Color
   End Structure
 
   Public Class Device
@@ -97,6 +103,12 @@ Namespace Microsoft.DirectX.Direct3D
       Dim objRecord As New DrawRecord With {.World = Transform.World, .Projection = Transform.Projection,
         .Material = Material, .PrimitiveType = PrimitiveType, .PrimitiveCount = PrimitiveCount}
       mobjTextures.TryGetValue(0, objRecord.Texture)
+      objRecord.VertexColor = Color.White
+      If RenderState.Lighting Then
+        Dim objLight As Color = RenderState.Ambient, objAmbient As Color = Material.Ambient
+        objRecord.VertexColor = Color.FromArgb(Material.Diffuse.A, CInt(objLight.R) * objAmbient.R \ 255,
+          CInt(objLight.G) * objAmbient.G \ 255, CInt(objLight.B) * objAmbient.B \ 255)
+      End If
       mobjDraws.Add(objRecord)
     End Sub
 
