@@ -44,11 +44,12 @@ Public Class RendererTests
     Return New PointF(X * Transform.M11 + Y * Transform.M21 + Transform.M41, X * Transform.M12 + Y * Transform.M22 + Transform.M42)
   End Function
 
-  Private Function RenderOne(ByVal Sprite As DaFlak.Sprite) As DrawRecord
+  Private Function RenderOne(ByVal Sprite As DaFlak.Sprite, Optional ByVal Renderer As DaFlakRenderer.Renderer = Nothing) As DrawRecord
+    Renderer = If(Renderer, mobjRenderer)
     Dim objScene As New DaFlak.DaFlak
     objScene.Layers.Add(MakeLayer(True, Sprite))
-    mobjRenderer.RenderScene(objScene)
-    Return Assert.Single(mobjRenderer.GetDevice().Draws)
+    Renderer.RenderScene(objScene)
+    Return Assert.Single(Renderer.GetDevice().Draws)
   End Function
 
   Public Sub Dispose() Implements IDisposable.Dispose
@@ -103,13 +104,9 @@ Public Class RendererTests
   Public Sub PixelSpaceIsTheClientAreaOfABorderedControl()
     Using objPanel As New Panel With {.Size = New Size(640, 480), .BorderStyle = BorderStyle.FixedSingle},
       objRenderer As New DaFlakRenderer.Renderer(objPanel, Function(Index) mobjTextures(Index))
-      Dim objScene As New DaFlak.DaFlak
-      objScene.Layers.Add(MakeLayer(True, MakeSprite(0)))
-      objRenderer.RenderScene(objScene)
-
       Dim objClient As Size = objPanel.ClientSize
       Assert.NotEqual(objPanel.Size, objClient)
-      Assert.Equal(New PointF(1, -1), Apply(objRenderer.GetDevice().Draws(0).Projection, objClient.Width, objClient.Height))
+      Assert.Equal(New PointF(1, -1), Apply(RenderOne(MakeSprite(0), objRenderer).Projection, objClient.Width, objClient.Height))
     End Using
   End Sub
 
