@@ -59,7 +59,7 @@ Public Class Renderer
     'The Vertex Buffer of a plane
     Private mobjVB As VertexBuffer
 
-    Private mblnSpriteBeninCalled As Boolean = False
+    Private mblnSpriteBeginCalled As Boolean = False
     Private mintRenderState As RenderingState = RenderingState.None
 
     Private mobjTarget As Control
@@ -133,7 +133,7 @@ Public Class Renderer
 
             'Start sprite rendering
             mobjSprite.Begin(mintSpriteRenderFlags)
-            mblnSpriteBeninCalled = True
+            mblnSpriteBeginCalled = True
 
             'Render all layers with overlapping
 
@@ -146,7 +146,7 @@ Public Class Renderer
 
             'Stop sprite rendering
             mobjSprite.End()
-            mblnSpriteBeninCalled = False
+            mblnSpriteBeginCalled = False
 
             .EndScene()
 
