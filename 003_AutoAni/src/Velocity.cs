@@ -45,12 +45,10 @@ namespace AutoAni
         /// </summary>
         public static Vector Lerp(Vector Left, Vector Right, float Value)
         {
-            Vector result = new Vector(
+            return new Vector(
                  Left.X + Value * (Right.X - Left.X),
                  Left.Y + Value * (Right.Y - Left.Y),
                  Left.Z + Value * (Right.Z - Left.Z));
-
-            return result;
         }
 
         /// <summary>
@@ -59,12 +57,10 @@ namespace AutoAni
         /// </summary>
         public Vector Lerp(Vector Source, float Value)
         {
-            Vector result = new Vector(
+            return new Vector(
                  Source.X + Value * (this.X - Source.X),
                  Source.Y + Value * (this.Y - Source.Y),
                  Source.Z + Value * (this.Z - Source.Z));
-
-            return result;
         }
     }
 }
