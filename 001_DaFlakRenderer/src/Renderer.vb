@@ -319,7 +319,7 @@ Public Class Renderer
 
             'Field of view, aspect, zNearClippingPlane, zFarClippingPlane
 
-            Dim fAspectRatio As Single = CType(Ctrl.ClientSize.Width / Ctrl.ClientSize.Height, Single)
+            Dim fAspectRatio As Single = Ctrl.ClientSize.Width / Ctrl.ClientSize.Height
             ' Dividing by a height of 0 gives no error here. Later frames replace this projection
             ' in RenderSprite.
             .Transform.Projection = Matrix.PerspectiveFovLH(Geometry.DegreeToRadian(90), fAspectRatio, 0.0F, 1000.0F)
