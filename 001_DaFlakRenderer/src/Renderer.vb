@@ -280,14 +280,8 @@ Public Class Renderer
 
         'Finally initialize the 3D device
 
-        Try
-
-            Me.mobjGFX = New Device(0, DeviceType.Hardware, Ctrl, _
-              CreateFlags.HardwareVertexProcessing, mobjPresent)
-
-        Catch e As Exception
-            Throw
-        End Try
+        Me.mobjGFX = New Device(0, DeviceType.Hardware, Ctrl, _
+          CreateFlags.HardwareVertexProcessing, mobjPresent)
 
         With mobjGFX
 
